@@ -647,13 +647,13 @@ handleError:
                         End If
                     End If
 
-                    If renameAttachmentWanted Then
-                        Dim fn As String = olAttachment.FileName
-                        Dim exceptList As String = GetSetting(CYSUtil.YSUtil_GetAppTitle(), "RenameAttachments", "ExceptionsList", "")
-                        If exceptList <> "" Then
-                            If CYSUtil.YSUtil_Compare(fn, exceptList) <> 0 Then renameAttachmentWanted = False
-                        End If
+                    Dim fn As String = olAttachment.FileName
+                    Dim exceptList As String = GetSetting(CYSUtil.YSUtil_GetAppTitle(), "RenameAttachments", "ExceptionsList", "")
+                    If exceptList <> "" Then
+                        If CYSUtil.YSUtil_Compare(fn, exceptList) <> 0 Then renameAttachmentWanted = False
+                    End If
 
+                    If renameAttachmentWanted Then
                         ' The suggested name is worked out even when prompting is off. Without a
                         ' prompt, it is used as is.
                         newAttachmentName = RenameAttachmentsShared.GlobalShared.FetchNewAttachmentName(olMailItem, olAttachment, renameFormat)

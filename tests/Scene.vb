@@ -52,10 +52,11 @@ Public MustInherit Class Scene
     ''' </summary>
     Protected Function Answering(ByVal answer As Action(Of Form), ByVal action As Action) As List(Of String)
         Dim titles As New List(Of String)
+        Dim answered As New HashSet(Of Form)
         Using timer As New Timer With {.Interval = 50}
             AddHandler timer.Tick, Sub()
                                        For Each box As Form In System.Windows.Forms.Application.OpenForms.Cast(Of Form).ToList()
-                                           If box.Modal AndAlso box.Visible AndAlso Not box.IsDisposed Then
+                                           If box.Modal AndAlso box.Visible AndAlso answered.Add(box) Then
                                                titles.Add(box.Text)
                                                answer(box)
                                            End If

@@ -161,13 +161,13 @@ Public Module GlobalShared
                 toAddress = smOlEmail.To
                 Dim Splitter() As String = {"; "}
                 Dim recipients() As String = toAddress.Split(Splitter, StringSplitOptions.RemoveEmptyEntries)
-                If recipients.GetUpperBound(0) = 1 Then
+                If recipients.Length = 1 Then
                     toAddress = recipients(0)
-                ElseIf recipients.GetUpperBound(0) = 2 Then
+                ElseIf recipients.Length = 2 Then
                     toAddress = recipients(0) & "; " & recipients(1)
-                ElseIf recipients.GetUpperBound(0) = 3 Then
+                ElseIf recipients.Length = 3 Then
                     toAddress = recipients(0) & "; " & recipients(1) & "; " & recipients(2)
-                ElseIf recipients.GetUpperBound(0) > 3 Then
+                ElseIf recipients.Length > 3 Then
                     toAddress = recipients(0) & "; " & recipients(1) & "; " & recipients(2) & " (and others)"
                 End If
             End If
