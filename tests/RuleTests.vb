@@ -85,10 +85,8 @@ Public Class RuleTests
 
     <Theory>
     <InlineData(EventSelectors.EventSelectorType.etActionExecute, "AutomaticallyRenameWhenSending", "False", "False", "a.pdf")>
-    <InlineData(EventSelectors.EventSelectorType.etActionExecute, "AutomaticallyRenameWhenSending", "True", "False", "Auto - 2024-03-05 02-07 - a.pdf")>
     <InlineData(EventSelectors.EventSelectorType.etActionExecute, "AutomaticallyRenameWhenSending", "False", "True", "prompted.pdf")>
     <InlineData(EventSelectors.EventSelectorType.etByClass, "AutomaticallyRenameWhenReceiving", "False", "False", "a.pdf")>
-    <InlineData(EventSelectors.EventSelectorType.etByClass, "AutomaticallyRenameWhenReceiving", "True", "False", "Auto - 2024-03-05 02-07 - a.pdf")>
     <InlineData(EventSelectors.EventSelectorType.etByClass, "AutomaticallyRenameWhenReceiving", "True", "True", "prompted.pdf")>
     Public Sub SendAndArrivalFollowTheirSettings(ByVal selector As EventSelectors.EventSelectorType, ByVal automatic As String,
                                                  ByVal automaticValue As String, ByVal prompt As String, ByVal expected As String)

@@ -4,6 +4,8 @@
 ''' cleared settings and its own log file.
 ''' </summary>
 Public MustInherit Class Scene
+    Implements IDisposable
+
     Protected Const AppTitle As String = "Elneto Software"
     Protected ReadOnly OlApp As New Microsoft.Office.Interop.Outlook.Application
     Protected ReadOnly Explorer As New Explorer(OlApp)
@@ -21,6 +23,10 @@ Public MustInherit Class Scene
         SaveSetting(AppTitle, "ElnetoSoftware", "LogFilePathName", Folder & "log.txt")
         Explorer.Activate()
         AddIn.YSStartup(Engine)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(Folder, True)
     End Sub
 
     Protected Sub Setting(ByVal name As String, ByVal value As String)
