@@ -136,24 +136,31 @@ Namespace ElnetoShared
 
     ''' <summary>The names of the files in FolderName that match FileNameMask, indexed from 0.</summary>
     Public Class CFileList
-        Public Property FileNameMask As String = "*.*"
-        Public Property FolderName As String
+        Private m_folderName As String
+        Private m_files As String() = {}
 
-        Private ReadOnly Property Files As String()
+        Public Property FileNameMask As String = "*.*"
+
+        ''' <summary>Setting it lists the folder's files, so that deleting them does not shift the list.</summary>
+        Public Property FolderName As String
             Get
-                Return Directory.GetFiles(FolderName, FileNameMask).Select(Function(f) Path.GetFileName(f)).ToArray()
+                Return m_folderName
             End Get
+            Set(ByVal value As String)
+                m_folderName = value
+                m_files = Directory.GetFiles(value, FileNameMask).Select(Function(f) Path.GetFileName(f)).ToArray()
+            End Set
         End Property
 
         Public ReadOnly Property FileCount As Integer
             Get
-                Return Files.Length
+                Return m_files.Length
             End Get
         End Property
 
         Public ReadOnly Property FileName(ByVal index As Integer) As String
             Get
-                Return Files(index)
+                Return m_files(index)
             End Get
         End Property
     End Class
