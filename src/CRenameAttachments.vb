@@ -564,7 +564,6 @@ handleError:
         On Error GoTo HandleError
         Dim AttachmentName As String = ""
         Dim olApp As Application = m_engine.olApp
-        Dim Attachments As Attachments = olMailItem.Attachments
         Dim renameAttachmentWanted As Boolean
         ' ln records the last step reached and is shown in the error message, which tells the
         ' caller where the failure happened.
@@ -572,7 +571,7 @@ handleError:
         Dim inspector As Inspector
         ' For button-driven renames, olMailItem is replaced by the inline response or the
         ' inspector's current item. It is passed ByRef, so the caller's variable changes too.
-        ' Attachments was read from the item as passed in, before this swap.
+        ' Attachments is read after this swap, so they are taken from and re-added to the same item.
         If Not ReceivingOrSendingEmail Then
             If ActiveExplorer Then
                 Dim explorer As Explorer = m_engine.olApp.ActiveExplorer()
@@ -592,6 +591,7 @@ handleError:
                 End If
             End If
         End If
+        Dim Attachments As Attachments = olMailItem.Attachments
         WriteToLog("Rename", "Attachment count: " & Attachments.Count)
         Dim tcount As Integer = Attachments.Count
         ln = 6
@@ -773,7 +773,11 @@ HandleError:
         Dim retVal As Boolean
         Dim htmlBody As String = olMailItem.HTMLBody
         Dim propAccessor As PropertyAccessor = olAttachment.PropertyAccessor
+        ' An attachment without a content id fails this read. cid then stays empty and the
+        ' attachment is not embedded.
+        On Error Resume Next
         Dim cid As String = propAccessor.GetProperty(contentIdPropTag)
+        On Error GoTo HandleError
         If cid <> "" Then
             If htmlBody.Contains(cid) = True Then
                 retVal = True

@@ -3,6 +3,7 @@
 ' explorer and one inspector can be active. Collections are 1-based, as Outlook's are. It has only the
 ' members that the add-in calls, and what the example and tests need to build a scene.
 Imports System.IO
+Imports System.Runtime.InteropServices
 
 Namespace Microsoft.Office.Interop.Outlook
 
@@ -154,11 +155,17 @@ Namespace Microsoft.Office.Interop.Outlook
         End Sub
     End Class
 
-    ''' <summary>MAPI properties by schema name; one that was never set reads as Nothing.</summary>
+    ''' <summary>MAPI properties by schema name. As in Outlook, reading one that was never set raises an error.</summary>
     Public Class PropertyAccessor
         Private ReadOnly m_values As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
 
         Public Function GetProperty(ByVal schemaName As String) As Object
+            If Not m_values.ContainsKey(schemaName) Then Throw New COMException("The property """ & schemaName & """ is unknown or cannot be found.")
+            Return m_values(schemaName)
+        End Function
+
+        ''' <summary>The property's value, or Nothing when it was never set, as Redemption's Fields reads it.</summary>
+        Friend Function Find(ByVal schemaName As String) As Object
             Dim value As Object = Nothing
             m_values.TryGetValue(schemaName, value)
             Return value

@@ -45,7 +45,7 @@ Namespace Redemption
         Public ReadOnly Property Fields(ByVal propTag As Integer) As Object
             Get
                 If propTag = PR_SENDER_EMAIL_ADDRESS Then Return Mail.SenderEmailAddress
-                Return Mail.PropertyAccessor.GetProperty("http://schemas.microsoft.com/mapi/proptag/0x" & propTag.ToString("X8"))
+                Return Mail.PropertyAccessor.Find("http://schemas.microsoft.com/mapi/proptag/0x" & propTag.ToString("X8"))
             End Get
         End Property
     End Class

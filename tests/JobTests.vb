@@ -37,10 +37,18 @@ Public Class JobTests
         Explorer.Selection.Add(mail)
         AddIn.YSExplorerOpen(Explorer)
 
-        Assert.Equal(1, AddIn.YSButtonAction(1, False))
+        Assert.Empty(Answering(PressingOk, Sub() Assert.Equal(1, AddIn.YSButtonAction(1, False))))
 
-        Assert.Equal({"Quarterly report - 2024-03-05 02-07 - figures.pdf", "Quarterly report - 2024-03-05 02-07 - notes.txt"}, NamesOf(mail))
+        Dim renamed As String() = {"Quarterly report - 2024-03-05 02-07 - figures.pdf", "Quarterly report - 2024-03-05 02-07 - notes.txt"}
+        Assert.Equal(renamed, NamesOf(mail))
         Assert.Equal("figures.pdf", ContentOf(mail.Attachments.Cast(Of Attachment).First(Function(a) a.FileName.EndsWith(".pdf"))))
+
+        ' With an inline reply open, the button renames the reply's attachments and leaves the selected mail's.
+        Dim reply As MailItem = NewMail("Reply", "answer.pdf")
+        Explorer.ActiveInlineResponse = reply
+        AddIn.YSButtonAction(1, False)
+        Assert.Equal({"Reply - 2024-03-05 02-07 - answer.pdf"}, NamesOf(reply))
+        Assert.Equal(renamed, NamesOf(mail))
     End Sub
 
     <Fact>
