@@ -683,6 +683,7 @@ handleError:
                                     Else
                                         newAttachmentName = olAttachment.FileName
                                     End If
+                                    pfe.Dispose()
                                 Else
                                     newAttachmentName = InputBox("Original Name: " & olAttachment.FileName & vbCrLf &
                                 "New Filename: ", "Rename Attachments Add-In", newAttachmentName)

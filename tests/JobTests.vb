@@ -39,7 +39,7 @@ Public Class JobTests
 
         Assert.Empty(Answering(PressingOk, Sub() Assert.Equal(1, AddIn.YSButtonAction(1, False))))
 
-        Dim renamed As String() = {"Quarterly report - 2024-03-05 02-07 - figures.pdf", "Quarterly report - 2024-03-05 02-07 - notes.txt"}
+        Dim renamed As String() = {"Quarterly report - 2024-03-05 14-07 - figures.pdf", "Quarterly report - 2024-03-05 14-07 - notes.txt"}
         Assert.Equal(renamed, NamesOf(mail))
         Assert.Equal("figures.pdf", ContentOf(mail.Attachments.Cast(Of Attachment).First(Function(a) a.FileName.EndsWith(".pdf"))))
 
@@ -47,7 +47,7 @@ Public Class JobTests
         Dim reply As MailItem = NewMail("Reply", "answer.pdf")
         Explorer.ActiveInlineResponse = reply
         AddIn.YSButtonAction(1, False)
-        Assert.Equal({"Reply - 2024-03-05 02-07 - answer.pdf"}, NamesOf(reply))
+        Assert.Equal({"Reply - 2024-03-05 14-07 - answer.pdf"}, NamesOf(reply))
         Assert.Equal(renamed, NamesOf(mail))
     End Sub
 
@@ -61,7 +61,7 @@ Public Class JobTests
 
         Assert.Equal(1, AddIn.YSButtonAction(2, False))
 
-        Assert.Equal({"Contract - 2024-03-05 02-07 - draft.docx"}, NamesOf(mail))
+        Assert.Equal({"Contract - 2024-03-05 14-07 - draft.docx"}, NamesOf(mail))
     End Sub
 
     <Fact>
@@ -74,7 +74,7 @@ Public Class JobTests
         Dim prompts As List(Of String) = Answering(PressingOk, Sub() AddIn.YSButtonAction(3, False))
 
         Assert.Equal({"Rename Attachments Add-In"}, prompts)
-        Assert.Equal({"Invoice - 2024-03-05 02-07 - invoice.pdf", "terms.pdf"}, NamesOf(mail))
+        Assert.Equal({"Invoice - 2024-03-05 14-07 - invoice.pdf", "terms.pdf"}, NamesOf(mail))
     End Sub
 
     <Fact>
@@ -84,7 +84,7 @@ Public Class JobTests
 
         AddIn.YSItemEvent(EventSelectors.EventSelectorType.etActionExecute, mail, False, "parent", "")
 
-        Assert.Equal({"Outgoing - 2024-03-05 02-07 - plan.pdf"}, NamesOf(mail))
+        Assert.Equal({"Outgoing - 2024-03-05 14-07 - plan.pdf"}, NamesOf(mail))
         Dim hash As String = ElnetoShared.YSUtil_GetMD5FromStringConvertToGUID("RenameAttachments" & "parent" & "Outgoing" & mail.ReceivedTime.ToString() & mail.EntryID).ToString()
         Assert.Equal({"EngineQueue: RenameAttachments; Status:Processing; " & hash, "EngineQueue: RenameAttachments; Status:Busy",
                       "EngineQueue: RenameAttachments; Status:Done; " & hash & "; Complete", "EngineQueue: RenameAttachments; Status:Ready"}, Engine.Messages)
@@ -97,7 +97,7 @@ Public Class JobTests
 
         AddIn.YSItemEvent(EventSelectors.EventSelectorType.etByClass, mail, False, "", "")
 
-        Assert.Equal({"Incoming - 2024-03-05 02-07 - scan.pdf"}, NamesOf(mail))
+        Assert.Equal({"Incoming - 2024-03-05 14-07 - scan.pdf"}, NamesOf(mail))
         Assert.Equal(4, Engine.Messages.Count)
     End Sub
 
@@ -112,7 +112,7 @@ Public Class JobTests
         Dim name As String = RenameAttachmentsShared.FetchNewAttachmentName(mail, mail.Attachments(1),
             "<received date> <sender name> <sender address> <to> <subject> <attachment name> <increment>")
 
-        Assert.Equal("2024-03-05 02-07 Ann Lee ann@example.com Bob Budget sheet 1.xlsx", name)
+        Assert.Equal("2024-03-05 14-07 Ann Lee ann@example.com Bob Budget sheet 1.xlsx", name)
     End Sub
 
     <Fact>
@@ -135,7 +135,7 @@ Public Class JobTests
         Dim notices As List(Of String) = Answering(PressingOk, Sub() AddIn.YSButtonAction(1, False))
 
         Assert.Equal({"Rename Attachments"}, notices)
-        Assert.Equal({"forwarded.msg", "Kept - 2024-03-05 02-07 - report.pdf", "logo1.png"}, NamesOf(mail))
+        Assert.Equal({"forwarded.msg", "Kept - 2024-03-05 14-07 - report.pdf", "logo1.png"}, NamesOf(mail))
     End Sub
 
     <Fact>

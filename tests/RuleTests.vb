@@ -80,7 +80,7 @@ Public Class RuleTests
 
         AddIn.YSButtonAction(1, False)
 
-        Assert.Equal({"Embedded - 2024-03-05 02-07 - shown.png", "hidden.png", "logo.png"}, NamesOf(mail))
+        Assert.Equal({"Embedded - 2024-03-05 14-07 - shown.png", "hidden.png", "logo.png"}, NamesOf(mail))
     End Sub
 
     <Theory>
@@ -144,7 +144,7 @@ Public Class RuleTests
         Dim pressingEnter As Action(Of Form) =
             Sub(box)
                 Dim name As TextBox = box.Controls.OfType(Of TextBox).First()
-                name.Text = If(name.Text.StartsWith("Locked - 2024-03-05 02-07 - b"), "edited", "cancelled")
+                name.Text = If(name.Text.StartsWith("Locked - 2024-03-05 14-07 - b"), "edited", "cancelled")
                 If name.Text = "edited" Then
                     GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(name, {New KeyPressEventArgs(ChrW(13))})
                 Else

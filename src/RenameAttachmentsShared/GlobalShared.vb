@@ -42,7 +42,7 @@ Public Module GlobalShared
     Public Const m_prefDisableAutoSettings As String = "DisableAutoSettings"
 
     Public Const m_defaultRenameFormat As String = "<subject> - <received date> - <attachment name>"
-    Public Const m_defaultRenameDateTimeFormat As String = "yyyy-MM-dd hh-mm"
+    Public Const m_defaultRenameDateTimeFormat As String = "yyyy-MM-dd HH-mm"
     Public Const m_prefDefaultRenameIncrement As Integer = 1
 
     ''' <summary>
