@@ -38,7 +38,7 @@ Public Class CRenameAttachments
 
     Private ReadOnly Property Key() As String Implements IModuleAPI.Key
         Get
-            Return CStr(61)
+            Return CStr(RenameAttachmentsShared.m_addInId)
         End Get
     End Property
 
@@ -74,7 +74,7 @@ Public Class CRenameAttachments
             m_engine = CType(Engine, IEngineAPI)
         End If
         ' Stores the same value that Key returns.
-        SaveSetting(CYSUtil.YSUtil_GetAppTitle(), "RenameAttachments", "AddInId", CStr(61))
+        SaveSetting(CYSUtil.YSUtil_GetAppTitle(), "RenameAttachments", "AddInId", CStr(RenameAttachmentsShared.m_addInId))
 
         'Load Strings
         CYSUtil.YSUtil_LoadLanguageStrings(m_langStrings, "RenameAttachments")
