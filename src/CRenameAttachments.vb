@@ -111,8 +111,8 @@ HandleError:
         ' Only "GetVisible" is answered, with the toolbar setting as "True" or "False". Every
         ' other message gets "noerror".
         If theMessage = "GetVisible" Then
-            Dim retVal As Boolean = GetSetting(CYSUtil.YSUtil_GetAppTitle(), "RenameAttachments", "ShowRenameButtonsInToolbar", True)
-            If retVal = True Then
+            Dim showButtonsInToolbar As Boolean = GetSetting(CYSUtil.YSUtil_GetAppTitle(), "RenameAttachments", "ShowRenameButtonsInToolbar", True)
+            If showButtonsInToolbar = True Then
                 YSSendMessage = "True"
             Else
                 YSSendMessage = "False"
@@ -122,20 +122,20 @@ HandleError:
 
     Private Function YSExplorerOpen(ByVal explorer As Explorer) As Integer Implements IModuleAPI.YSExplorerOpen
         Dim olApp As Application = m_engine.olApp
-        Dim ns1 As [NameSpace] = olApp.GetNamespace("MAPI")
+        Dim olNamespace As [NameSpace] = olApp.GetNamespace("MAPI")
         ' Pointing the Redemption session's MAPIOBJECT at Outlook's namespace shares the session
         ' Outlook is already logged on to.
         m_RDOSession = CreateObject("SSOutlook.SSRDOSession")
-        m_RDOSession.MAPIOBJECT = ns1.MAPIOBJECT
-        ns1 = Nothing
+        m_RDOSession.MAPIOBJECT = olNamespace.MAPIOBJECT
+        olNamespace = Nothing
         olApp = Nothing
 
         ' Settings are applied before the toolbar setting is read below, so a branch that hides
         ' the toolbar buttons takes effect on this open.
         EnsureSettings()
 
-        Dim retVal As Boolean = GetSetting(CYSUtil.YSUtil_GetAppTitle(), "RenameAttachments", "ShowRenameButtonsInToolbar", True)
-        If retVal = True Then
+        Dim showButtonsInToolbar As Boolean = GetSetting(CYSUtil.YSUtil_GetAppTitle(), "RenameAttachments", "ShowRenameButtonsInToolbar", True)
+        If showButtonsInToolbar = True Then
             m_engine.YSAddButtonExplorer(Me, m_explorerButtonId, 0, "Rename Attachments Add-In", False, explorer, "RenameAttachments", "Rename Attachments")
         End If
 
@@ -170,8 +170,8 @@ HandleError:
 
     Private Function YSInspectorOpen(ByVal inspector As Inspector) As Integer Implements IModuleAPI.YSInspectorOpen
         On Error GoTo HandleError
-        Dim retVal As Boolean = GetSetting(CYSUtil.YSUtil_GetAppTitle(), "RenameAttachments", "ShowRenameButtonsInToolbar", True)
-        If retVal = True Then
+        Dim showButtonsInToolbar As Boolean = GetSetting(CYSUtil.YSUtil_GetAppTitle(), "RenameAttachments", "ShowRenameButtonsInToolbar", True)
+        If showButtonsInToolbar = True Then
             m_engine.YSAddButtonInspector(Me, m_inspectorButtonId, 0, "Rename Attachments Add-In", False, inspector, "RenameAttachments" & "-" &
                                           "Inspector", "Rename Attachments")
         End If
@@ -223,7 +223,7 @@ HandleError:
                 ' then skipped.
                 olMailItem = TryCast(olItem, MailItem)
                 If Not olMailItem Is Nothing Then
-                    Dim ActiveExplorer As Boolean = True
+                    Dim renameAllWanted As Boolean = True
                     Dim renameFormat As String = GetSetting(CYSUtil.YSUtil_GetAppTitle(), "RenameAttachments", "RenameFormat", "<subject> - <received date> - <attachment name>")
                     Dim PromptToRename As Boolean
 
@@ -233,7 +233,7 @@ HandleError:
                         PromptToRename = CBool(GetSetting(CYSUtil.YSUtil_GetAppTitle(), "RenameAttachments", "AlwaysPromptToRename", True))
                     End If
 
-                    Rename(olMailItem, ActiveExplorer, renameFormat, PromptToRename, False, False)
+                    Rename(olMailItem, renameAllWanted, renameFormat, PromptToRename, False, False)
                 End If
             End If
         ElseIf buttonId = m_explorerButtonId Or (buttonId = m_contextMenuExplorerButtonId And m_attachmentSelection Is Nothing) Then
@@ -246,7 +246,7 @@ HandleError:
                 If CYSUtil.OutlookTypeName(olItem) = "MailItem" Then
                     olMailItem = TryCast(olItem, MailItem)
                     If Not olMailItem Is Nothing Then
-                        Dim ActiveExplorer As Boolean = True
+                        Dim renameAllWanted As Boolean = True
                         Dim renameFormat As String = GetSetting(CYSUtil.YSUtil_GetAppTitle(), "RenameAttachments", "RenameFormat", "<subject> - <received date> - <attachment name>")
                         Dim PromptToRename As Boolean
 
@@ -257,7 +257,7 @@ HandleError:
                                 GetSetting(CYSUtil.YSUtil_GetAppTitle(), "RenameAttachments", "AlwaysPromptToRename", True))
                         End If
 
-                        Rename(olMailItem, ActiveExplorer, renameFormat, PromptToRename, True, False)
+                        Rename(olMailItem, renameAllWanted, renameFormat, PromptToRename, True, False)
                     End If
                     ' References are cleared on every pass so the COM objects are not held across
                     ' items.
@@ -278,10 +278,10 @@ HandleError:
                     If CYSUtil.OutlookTypeName(olItem) = "MailItem" Then
                         olMailItem = TryCast(olItem, MailItem)
                         If Not olMailItem Is Nothing Then
-                            Dim ActiveExplorer As Boolean = False
+                            Dim renameAllWanted As Boolean = False
                             Dim renameFormat As String = GetSetting(CYSUtil.YSUtil_GetAppTitle(), "RenameAttachments", "RenameFormat", "<subject> - <received date> - <attachment name>")
                             Dim PromptToRename As Boolean = True
-                            Rename(olMailItem, ActiveExplorer, renameFormat, PromptToRename, True,
+                            Rename(olMailItem, renameAllWanted, renameFormat, PromptToRename, True,
                                    False, m_attachmentSelection)
 
                             ' The selection is released after use so a later click does not reuse
@@ -301,10 +301,10 @@ HandleError:
                 If CYSUtil.OutlookTypeName(olItem) = "MailItem" Then
                     olMailItem = TryCast(olItem, MailItem)
                     If Not olMailItem Is Nothing Then
-                        Dim ActiveExplorer As Boolean = False
+                        Dim renameAllWanted As Boolean = False
                         Dim renameFormat As String = GetSetting(CYSUtil.YSUtil_GetAppTitle(), "RenameAttachments", "RenameFormat", "<subject> - <received date> - <attachment name>")
                         Dim PromptToRename As Boolean = True
-                        Rename(olMailItem, ActiveExplorer, renameFormat, PromptToRename, False,
+                        Rename(olMailItem, renameAllWanted, renameFormat, PromptToRename, False,
                                False, m_attachmentSelection)
 
                         CYSUtil.YSUtil_DestroyComObject(m_attachmentSelection)
