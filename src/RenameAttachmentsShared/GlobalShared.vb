@@ -68,18 +68,18 @@ Public Module GlobalShared
         lineNumber = 4
 
         Dim s As String
-        Dim DestDirName As String
+        Dim newName As String
         Dim NewFileName As String
         Dim x As Integer
 
-        DestDirName = renameFormat
+        newName = renameFormat
 
-        WriteToLog("FetchNewAttachmentName", "Rename Keywords: " & DestDirName)
+        WriteToLog("FetchNewAttachmentName", "Rename Keywords: " & newName)
 
         lineNumber = 6
 
         'Received Date
-        If DestDirName.IndexOf("<received date>", StringComparison.InvariantCultureIgnoreCase) >= 0 Then
+        If newName.IndexOf("<received date>", StringComparison.InvariantCultureIgnoreCase) >= 0 Then
             lineNumber = 8
             s = GetSetting(YSUtil_GetAppTitle(), m_section, m_prefRenameDateTimeFormat, m_defaultRenameDateTimeFormat)
             Dim ReplacementDate As Date = olEmail.ReceivedTime
@@ -95,23 +95,23 @@ Public Module GlobalShared
             ' A custom date format can produce "/" or ":", and neither is allowed in a file name.
             NewFileName = Replace(NewFileName, "/", "-")
             NewFileName = Replace(NewFileName, ":", "-")
-            DestDirName = Replace(DestDirName, "<received date>", NewFileName, 1, -1, CompareMethod.Text)
+            newName = Replace(newName, "<received date>", NewFileName, 1, -1, CompareMethod.Text)
         End If
 
         lineNumber = 10
 
         'Sender Name
-        If InStr(1, DestDirName, "<sender name>", CompareMethod.Text) <> 0 Then
+        If InStr(1, newName, "<sender name>", CompareMethod.Text) <> 0 Then
             lineNumber = 12
             Dim SenderName As String
             SenderName = olEmail.SenderName
-            DestDirName = Replace(DestDirName, "<sender name>", SenderName, 1, -1, CompareMethod.Text)
+            newName = Replace(newName, "<sender name>", SenderName, 1, -1, CompareMethod.Text)
         End If
 
         lineNumber = 14
 
         'Sender Address
-        If InStr(1, DestDirName, "<sender address>", CompareMethod.Text) <> 0 Then
+        If InStr(1, newName, "<sender address>", CompareMethod.Text) <> 0 Then
             lineNumber = 16
             Dim senderAddress As String
             Dim acheck As New ElnetoShared.CExtendedMAPIProperties
@@ -139,14 +139,14 @@ Public Module GlobalShared
             lineNumber = 24
 
             smOlEmail = Nothing
-            DestDirName = Replace(DestDirName, "<sender address>", senderAddress, 1, -1, CompareMethod.Text)
+            newName = Replace(newName, "<sender address>", senderAddress, 1, -1, CompareMethod.Text)
             acheck = Nothing
         End If
 
         lineNumber = 26
 
         'Recipients (To)
-        If InStr(1, DestDirName, "<to>", CompareMethod.Text) <> 0 Then
+        If InStr(1, newName, "<to>", CompareMethod.Text) <> 0 Then
             lineNumber = 28
             Dim toAddress As String
             Dim acheck As New ElnetoShared.CExtendedMAPIProperties
@@ -174,14 +174,14 @@ Public Module GlobalShared
             lineNumber = 32
 
             smOlEmail = Nothing
-            DestDirName = Replace(DestDirName, "<to>", toAddress, 1, -1, CompareMethod.Text)
+            newName = Replace(newName, "<to>", toAddress, 1, -1, CompareMethod.Text)
             acheck = Nothing
         End If
 
         lineNumber = 34
 
         'Subject
-        If InStr(1, DestDirName, "<subject>", CompareMethod.Text) <> 0 Then
+        If InStr(1, newName, "<subject>", CompareMethod.Text) <> 0 Then
             Dim Subject As String = olEmail.Subject
             ' An empty subject, or one made only of invalid characters, gets a placeholder so the
             ' token never collapses to nothing.
@@ -204,10 +204,10 @@ Public Module GlobalShared
 
             lineNumber = 40
             WriteToLog("FetchNewAttachmentName", "Subject: " & Subject)
-            DestDirName = Replace(DestDirName, "<subject>", Subject, 1, -1, CompareMethod.Text)
+            newName = Replace(newName, "<subject>", Subject, 1, -1, CompareMethod.Text)
         End If
 
-        WriteToLog("FetchNewAttachmentName", "NewFileName after Subject: " & DestDirName)
+        WriteToLog("FetchNewAttachmentName", "NewFileName after Subject: " & newName)
 
         lineNumber = 44
 
@@ -215,17 +215,17 @@ Public Module GlobalShared
         If AttachmentName <> "" Then
             lineNumber = 46
             s = YSUtil_MakeValidFileName(AttachmentName)
-            DestDirName = Replace(DestDirName, "<attachment name>", s, 1, -1, CompareMethod.Text)
+            newName = Replace(newName, "<attachment name>", s, 1, -1, CompareMethod.Text)
         End If
 
         lineNumber = 48
 
         'Increment
         x = GetSetting(YSUtil_GetAppTitle(), m_section, m_prefRenameIncrement, m_prefDefaultRenameIncrement)
-        Dim searchStartPos As Integer = DestDirName.IndexOf("<increment>", System.StringComparison.OrdinalIgnoreCase)
+        Dim searchStartPos As Integer = newName.IndexOf("<increment>", System.StringComparison.OrdinalIgnoreCase)
         If searchStartPos >= 0 Then
             lineNumber = 50
-            DestDirName = Replace(DestDirName, "<increment>", x, 1, -1, CompareMethod.Text)
+            newName = Replace(newName, "<increment>", x, 1, -1, CompareMethod.Text)
             x = x + 1
             SaveSetting(YSUtil_GetAppTitle(), m_section, m_prefRenameIncrement, x)
         End If
@@ -234,7 +234,7 @@ Public Module GlobalShared
 
         ' The extension is added after validation, so it is not cleaned by that call. The
         ' excluded-character pass below still affects it.
-        NewFileName = YSUtil_MakeValidFileName(DestDirName) & Extension
+        NewFileName = YSUtil_MakeValidFileName(newName) & Extension
 
         lineNumber = 54
 
